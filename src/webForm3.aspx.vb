@@ -7,7 +7,7 @@ Partial Class WebForm3
 
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        If Page.DesignMode = True Then Exit Sub
+        If Me.DesignMode = True Then Exit Sub
         ' Data and columns are set only on the first request.
         If Page.IsPostBack = True Then Exit Sub
         '
@@ -121,7 +121,7 @@ Partial Class WebForm3
     '   Custom Summary support code VB.Net
     '
     Private Sub oGrid_InitializeBand(ByVal sender As Object, ByVal e As BandEventArgs) Handles oGrid.InitializeBand
-        If Page.DesignMode = True Then Exit Sub
+        If Me.DesignMode = True Then Exit Sub
         'the grid isOk to proceed with customization
         e.Band.Behaviors.CreateBehavior(Of SummaryRow)()
         '

@@ -6,7 +6,7 @@ Partial Class WebForm4
     Inherits System.Web.UI.Page
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        If Page.DesignMode = True Then Exit Sub
+        If Me.DesignMode = True Then Exit Sub
         ' Data and columns are set only on the first request.
         If Page.IsPostBack = True Then Exit Sub
         '
@@ -59,7 +59,7 @@ Partial Class WebForm4
     '   Custom Summary support code VB.Net
     '
     Private Sub oGrid_InitializeBand(ByVal sender As Object, ByVal e As BandEventArgs) Handles oGrid.InitializeBand
-        If Page.DesignMode = True Then Exit Sub
+        If Me.DesignMode = True Then Exit Sub
         'the grid isOk to proceed with customization
         e.Band.Behaviors.CreateBehavior(Of SummaryRow)()
         '

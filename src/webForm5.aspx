@@ -1,0 +1,13 @@
+<%@ Page AutoEventWireup="false" Inherits="IGSamples.WebForm5" %>
+<%@ Register Assembly="GridControls" Namespace="Infragistics.Web.UI.GridControls" TagPrefix="ig" %>
+<!DOCTYPE html>
+<html>
+<head><title>webForm5</title></head>
+<body>
+  <form runat="server">
+    <asp:ScriptManager ID="ScriptManager1" runat="server" />
+    <ig:WebHierarchicalDataGrid ID="oGrid" runat="server" />
+    <ig:WebExcelExporter ID="oExporter" runat="server" />
+  </form>
+</body>
+</html>
