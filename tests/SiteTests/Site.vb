@@ -17,8 +17,9 @@ Module Site
             fields.Add(New KeyValuePair(Of String, String)(input.Groups(1).Value, WebUtility.HtmlDecode(input.Groups(2).Value)))
         Next
         For i As Integer = 0 To extra.Length - 1 Step 2
-            fields.RemoveAll(Function(f) f.Key = extra(i))
-            fields.Add(New KeyValuePair(Of String, String)(extra(i), extra(i + 1)))
+            Dim name As String = extra(i)
+            fields.RemoveAll(Function(f) f.Key = name)
+            fields.Add(New KeyValuePair(Of String, String)(name, extra(i + 1)))
         Next
         Return Read(Client.PostAsync(path, New FormUrlEncodedContent(fields)).Result)
     End Function
