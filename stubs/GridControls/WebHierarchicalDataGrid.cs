@@ -35,7 +35,6 @@ namespace Infragistics.Web.UI.GridControls
     {
         DataTable _table;
         ContainerGrid _top;
-        bool _bound;
         readonly Dictionary<DataRelation, ChildBand> _childBands = new Dictionary<DataRelation, ChildBand>();
 
         public event EventHandler<BandEventArgs> InitializeBand;
@@ -66,7 +65,6 @@ namespace Infragistics.Web.UI.GridControls
             EnsureBand();
             var data = (DataSet)DataSource;
             _table = string.IsNullOrEmpty(DataMember) ? data.Tables[0] : data.Tables[DataMember];
-            _bound = true;
             Build();
         }
 
@@ -202,7 +200,7 @@ namespace Infragistics.Web.UI.GridControls
 
         protected override void OnPreRender(EventArgs e)
         {
-            if (DataSource != null && !_bound) DataBind();
+            if (DataSource != null && _top == null) DataBind();
             EnsureBand();
             if (_top == null) Build();
             base.OnPreRender(e);
