@@ -165,6 +165,9 @@ namespace Infragistics.Web.UI.GridControls
         string KeyOf(DataRow row, int index) =>
             string.IsNullOrEmpty(DataKeyFields) ? index.ToString(CultureInfo.InvariantCulture) : Text(row[DataKeyFields]);
 
+        // The name of a form field of the grid's: "c" for a cell, "d" for deletions, "a" for the add-new row, "u" for Update.
+        string Field(params string[] parts) => UniqueID + "$" + string.Join("$", parts);
+
         static string Text(object value) => Convert.ToString(value, CultureInfo.InvariantCulture);
 
         static object Parse(string text, DataColumn column) =>
@@ -176,7 +179,7 @@ namespace Infragistics.Web.UI.GridControls
             var form = Page.Request.Form;
             var editing = Behaviors.EditingCore?.Behaviors;
             var columns = ColumnsOf(this, _table);
-            var deleted = form.GetValues(UniqueID + "$d") ?? new string[0];
+            var deleted = form.GetValues(Field("d")) ?? new string[0];
             var rows = _table.Rows.Cast<DataRow>().ToList();
             for (int i = 0; i < rows.Count; i++)
             {
@@ -184,13 +187,13 @@ namespace Infragistics.Web.UI.GridControls
                 if (editing?.CellEditing?.Enabled == true)
                     foreach (var column in columns)
                     {
-                        string text = form[UniqueID + "$c$" + key + "$" + column.Key];
+                        string text = form[Field("c", key, column.Key)];
                         if (text != null && text != Text(rows[i][column.DataFieldName]))
                             rows[i][column.DataFieldName] = Parse(text, _table.Columns[column.DataFieldName]);
                     }
                 if (editing?.RowDeleting?.Enabled == true && deleted.Contains(key)) _table.Rows.Remove(rows[i]);
             }
-            var added = columns.Select(c => form[UniqueID + "$a$" + c.Key]).ToList();
+            var added = columns.Select(c => form[Field("a", c.Key)]).ToList();
             if (editing?.RowAdding?.Enabled != true || added.All(string.IsNullOrEmpty)) return;
             var row = _table.NewRow();
             for (int i = 0; i < columns.Count; i++)
@@ -232,15 +235,16 @@ namespace Infragistics.Web.UI.GridControls
             for (int i = 0; i < grid.Rows.Count; i++)
             {
                 var record = grid.Rows[i];
-                string key = KeyOf(record.DataRow, i);
+                // Only the top band is edited, and only its table holds the DataKeyFields.
+                string key = editing == null ? null : KeyOf(record.DataRow, i);
                 writer.RenderBeginTag("tr");
                 foreach (var column in grid.Columns)
                 {
                     string text = Text(record.Items[column.Key].Value);
-                    if (editCells) InputCell(writer, "text", UniqueID + "$c$" + key + "$" + column.Key, text);
+                    if (editCells) InputCell(writer, "text", Field("c", key, column.Key), text);
                     else Cell(writer, "td", text);
                 }
-                if (delete) InputCell(writer, "checkbox", UniqueID + "$d", key);
+                if (delete) InputCell(writer, "checkbox", Field("d"), key);
                 writer.RenderEndTag();
                 foreach (var child in record.Children)
                 {
@@ -257,7 +261,7 @@ namespace Infragistics.Web.UI.GridControls
             writer.RenderEndTag();
             if (editing == null) return;
             writer.AddAttribute("type", "submit");
-            writer.AddAttribute("name", UniqueID + "$u");
+            writer.AddAttribute("name", Field("u"));
             writer.AddAttribute("value", "Update");
             writer.RenderBeginTag("input");
             writer.RenderEndTag();
@@ -267,7 +271,7 @@ namespace Infragistics.Web.UI.GridControls
         {
             writer.AddAttribute("class", "addNewRow");
             writer.RenderBeginTag("tr");
-            foreach (var column in grid.Columns) InputCell(writer, "text", UniqueID + "$a$" + column.Key, "");
+            foreach (var column in grid.Columns) InputCell(writer, "text", Field("a", column.Key), "");
             writer.RenderEndTag();
         }
 
