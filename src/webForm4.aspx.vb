@@ -147,8 +147,8 @@ Partial Class WebForm4
 
     Private Function oGrid_CalculateCustomSummary(ByVal sender As Object, _
               ByVal e As CustomSummaryEventArgs) As Object Handles oGrid.CalculateCustomSummary
-        Dim ret1 As Double
-        Dim ret2 As Double
+        Dim mean As Double
+        Dim sum As Double
         Dim rowCount As Integer
         Dim row As GridRecord
 
@@ -165,27 +165,27 @@ Partial Class WebForm4
                 '
                 ' Basically I am just calculation the STDEV.P(YIELD) using an decress structure.
 
-                ret2 = 0
+                sum = 0
                 rowCount = 0
                 ' YIELD is always read from the top-level rows, whichever column raised the
                 ' summary, so YIELD and STOP_DATE_FILTER show the same figure.
                 For Each row In oGrid.Rows
-                    ret2 = ret2 + Convert.ToDouble(CType(row.Items.FindItemByKey("YIELD"), ControlDataItem).Value)
+                    sum = sum + Convert.ToDouble(CType(row.Items.FindItemByKey("YIELD"), ControlDataItem).Value)
                     rowCount = rowCount + 1
                 Next
                 ' With no rows this is 0 divided by 0, giving NaN for a Double.
-                ret1 = ret2 / rowCount
-                ret2 = 0
+                mean = sum / rowCount
+                sum = 0
                 For Each row In oGrid.Rows
-                    ret2 = ret2 + ((ret1 - Convert.ToDouble(CType(row.Items.FindItemByKey("YIELD"), ControlDataItem).Value)) ^ 2)
+                    sum = sum + ((mean - Convert.ToDouble(CType(row.Items.FindItemByKey("YIELD"), ControlDataItem).Value)) ^ 2)
                 Next
                 ' Dividing by n minus one gives the sample standard deviation. A single row makes
                 ' this 0/0, so the result is NaN.
                 rowCount = rowCount - 1
-                ret2 = ret2 / (rowCount)
+                sum = sum / (rowCount)
                 ' Example: yields 2, 4 and 6 give a mean of 4 and squared deviations summing to 8,
                 ' so 8/2 = 4 and the result is 2.00. Math.Round sends midpoints to the even digit.
-                Return Math.Round(Math.Sqrt(ret2), 2)
+                Return Math.Round(Math.Sqrt(sum), 2)
 
             Case "Custom2"
 
