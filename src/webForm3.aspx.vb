@@ -77,14 +77,14 @@ Partial Class WebForm3
                 ' This always reads YIELD from the top-level rows, whichever column raised the
                 ' summary, so YIELD and STOP_DATE_FILTER show the same figure.
                 For Each row In oGrid.Rows
-                    sum = sum + Convert.ToDouble(CType(row.Items.FindItemByKey("YIELD"), ControlDataItem).Value)
+                    sum = sum + Convert.ToDouble(row.Items.FindItemByKey("YIELD").Value)
                     rowCount = rowCount + 1
                 Next
                 ' With no rows this is 0 divided by 0, which gives NaN for a Double.
                 mean = sum / rowCount
                 sum = 0
                 For Each row In oGrid.Rows
-                    sum = sum + ((mean - Convert.ToDouble(CType(row.Items.FindItemByKey("YIELD"), ControlDataItem).Value)) ^ 2)
+                    sum = sum + ((mean - Convert.ToDouble(row.Items.FindItemByKey("YIELD").Value)) ^ 2)
                 Next
                 ' Dividing by n minus one gives the sample standard deviation. With a single row
                 ' this is 0/0, and the result is NaN.

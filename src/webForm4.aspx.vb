@@ -170,14 +170,14 @@ Partial Class WebForm4
                 ' YIELD is always read from the top-level rows, whichever column raised the
                 ' summary, so YIELD and STOP_DATE_FILTER show the same figure.
                 For Each row In oGrid.Rows
-                    sum = sum + Convert.ToDouble(CType(row.Items.FindItemByKey("YIELD"), ControlDataItem).Value)
+                    sum = sum + Convert.ToDouble(row.Items.FindItemByKey("YIELD").Value)
                     rowCount = rowCount + 1
                 Next
                 ' With no rows this is 0 divided by 0, giving NaN for a Double.
                 mean = sum / rowCount
                 sum = 0
                 For Each row In oGrid.Rows
-                    sum = sum + ((mean - Convert.ToDouble(CType(row.Items.FindItemByKey("YIELD"), ControlDataItem).Value)) ^ 2)
+                    sum = sum + ((mean - Convert.ToDouble(row.Items.FindItemByKey("YIELD").Value)) ^ 2)
                 Next
                 ' Dividing by n minus one gives the sample standard deviation. A single row makes
                 ' this 0/0, so the result is NaN.
