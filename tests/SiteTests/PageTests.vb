@@ -77,7 +77,8 @@ Public Class PageTests
         For Each row As DataRow In band
             rows.Add(String.Join("|", columns.Select(Function(c) row(c).ToString())))
             For Each relation As DataRelation In row.Table.ChildRelations
-                If row.GetChildRows(relation).Length > 0 Then AddBand(rows, row.GetChildRows(relation))
+                Dim children As DataRow() = row.GetChildRows(relation)
+                If children.Length > 0 Then AddBand(rows, children)
             Next
         Next
     End Sub
